@@ -52,6 +52,9 @@ Public Class Features
     Public Function ReplaceFeaturesCollection(ByVal col As Collection) As Collection
         Return col
     End Function
+    Public Function FeatureAvailable(ByVal FeatureGUID As String) As Boolean
+        Return False
+    End Function
     Public Function CloneCounter(ByVal F As Feature, ByRef NewUniqueGUID As String) As Collection
         Return New Collection
     End Function
