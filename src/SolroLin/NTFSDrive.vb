@@ -345,6 +345,7 @@ Partial Public Class NTFSDrive
                         For i As UInt64 = ext.FirstSector To ext.LastSector Step indxAllocSectorsPerExtent
                             Dim bytIndx() As Byte = Nothing
                             bytIndx = _ds.ReadSector(i, indxAllocSectorsPerExtent)
+                            ApplyFixups(bytIndx)
                             ' An empty read skips the block. Blocks without the "INDX" signature
                             ' are skipped by the Select below.
                             If bytIndx.Length > 0 Then
@@ -725,6 +726,7 @@ Partial Public Class NTFSDrive
                 ' NumberOfSectors is a Byte, so records of up to 255 sectors fit.
                 mfr.NumberOfSectors = (BPD.MFTRecordSize / BPD.BytesPerSector)
                 Dim b() As Byte = _ds.ReadSector(LogicalSector, (BPD.MFTRecordSize / BPD.BytesPerSector))
+                ApplyFixups(b)
                 ' A short read leaves the MFR unparsed.
                 If b.Length = BPD.MFTRecordSize Then
                     Dim bytfileHeader() As Byte = PtrCopy(b, ptr, 4, BPD.MFTRecordSize)
