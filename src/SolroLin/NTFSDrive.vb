@@ -555,17 +555,17 @@ Partial Public Class NTFSDrive
                 ' bytes.
                 Dim bInUse As Byte = b(ByteOffsetInByteInUse)
                 Dim boolInUseVal As Boolean = True
-                ' Bit offset 0 is tested against &H80, so bits are counted from the most
+                ' Bit offset 0 is tested against &H1, as the $Bitmap counts bits from the least
                 ' significant end of each byte.
                 Select Case BitOffsetInByteInUse
-                    Case 0 : boolInUseVal = CBool(bInUse And &H80)
-                    Case 1 : boolInUseVal = CBool(bInUse And &H40)
-                    Case 2 : boolInUseVal = CBool(bInUse And &H20)
-                    Case 3 : boolInUseVal = CBool(bInUse And &H10)
-                    Case 4 : boolInUseVal = CBool(bInUse And &H8)
-                    Case 5 : boolInUseVal = CBool(bInUse And &H4)
-                    Case 6 : boolInUseVal = CBool(bInUse And &H2)
-                    Case 7 : boolInUseVal = CBool(bInUse And &H1)
+                    Case 0 : boolInUseVal = CBool(bInUse And &H1)
+                    Case 1 : boolInUseVal = CBool(bInUse And &H2)
+                    Case 2 : boolInUseVal = CBool(bInUse And &H4)
+                    Case 3 : boolInUseVal = CBool(bInUse And &H8)
+                    Case 4 : boolInUseVal = CBool(bInUse And &H10)
+                    Case 5 : boolInUseVal = CBool(bInUse And &H20)
+                    Case 6 : boolInUseVal = CBool(bInUse And &H40)
+                    Case 7 : boolInUseVal = CBool(bInUse And &H80)
                 End Select
                 If boolInUseVal = True Then
                     retVal = 1
