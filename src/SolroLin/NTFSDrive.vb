@@ -513,6 +513,8 @@ Partial Public Class NTFSDrive
                     ' Example: a record at sector 6291470 with 1024-byte records on 512-byte
                     ' sectors gives LastSector 6291471.
                     e.LastSector = Math.Round(e.FirstSector + (BPD.MFTRecordSize / BPD.BytesPerSector) - 1)
+                    e.dictPhysicalFirstSectorOffsets = _ds.LogicalSectorToPhysicalSector(e.FirstSector, BPD.BytesPerSector)
+                    e.dictPhysicalLastSectorOffsets = _ds.LogicalSectorToPhysicalSector(e.LastSector, BPD.BytesPerSector)
                     col.Add(e)
                     Return col
                 Else
