@@ -1,8 +1,44 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text
+
 Namespace FeaturesOnDemand
-' STUB: to be written.
+''' <summary>
+''' The order page of one feature. The page at URL is downloaded and its text shown (a
+''' WebBrowser control does not work under Mono). The caller reads BuyClicked after ShowDialog and
+''' then calls Close.
+''' </summary>
 Public Class frmPurchase
-    Inherits System.Windows.Forms.Form
+
     Public URL As String = ""
-    Public BuyClicked As Boolean
+    ''' <summary>
+    ''' True only after the Buy button was clicked.
+    ''' </summary>
+    Public BuyClicked As Boolean = False
+
+    Private Sub frmPurchase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Try
+            Dim req As HttpWebRequest = CType(WebRequest.Create(URL), HttpWebRequest)
+            req.Timeout = 5000
+            req.ReadWriteTimeout = 5000
+            Using resp = req.GetResponse(), sr As New StreamReader(resp.GetResponseStream(), Encoding.UTF8)
+                ' Line ends are made vbCrLf so the multi-line TextBox breaks lines everywhere.
+                txtPage.Text = sr.ReadToEnd().Replace(vbCr, "").Replace(vbLf, vbCrLf)
+            End Using
+        Catch ex As Exception
+            txtPage.Text = "The order page could not be loaded: " & ex.Message
+        End Try
+        txtPage.SelectionStart = 0
+    End Sub
+
+    Private Sub btnBuy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBuy.Click
+        BuyClicked = True
+        Me.Hide()
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Me.Hide()
+    End Sub
+
 End Class
 End Namespace
