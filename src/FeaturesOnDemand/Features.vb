@@ -43,7 +43,7 @@ Public Class Features
         _SandBoxURLArg = SandBoxURLArg
         If CStr(_Settings("FeaturesInstanceGUID")) = "" Then
             _Settings("FeaturesInstanceGUID") = Guid.NewGuid().ToString()
-            _Settings.Save()
+            SaveSettings()
         End If
         colFeatures = FeatureStringSetToCollection(ProductGUID, InstanceGUID, CStr(_Settings("FeaturesCollection")))
     End Sub
@@ -256,6 +256,17 @@ Public Class Features
             End Select
         Next
         _Settings("FeaturesCollection") = FeatureCollectionToString(colFeatures)
+        SaveSettings()
+    End Sub
+
+    ''' <summary>
+    ''' Saves the settings. Mono writes a user setting that still holds its default value as an
+    ''' empty value, so the user settings kept here are first assigned their own values.
+    ''' </summary>
+    Private Sub SaveSettings()
+        For Each sName As String In New String() {"FeaturesInstanceGUID", "FeaturesInstanceRevoked", "FeaturesCollection"}
+            _Settings(sName) = _Settings(sName)
+        Next
         _Settings.Save()
     End Sub
 
