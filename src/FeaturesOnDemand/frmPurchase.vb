@@ -33,11 +33,13 @@ Public Class frmPurchase
 
     Private Sub btnBuy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBuy.Click
         BuyClicked = True
-        Me.Hide()
+        ' Closing a modal dialog only hides it, so the caller can still read BuyClicked. Hide
+        ' would leave the other windows disabled under Mono.
+        Me.Close()
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        Me.Hide()
+        Me.Close()
     End Sub
 
 End Class
