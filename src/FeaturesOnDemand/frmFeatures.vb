@@ -62,7 +62,6 @@ Public Class frmFeatures
             g.Dispose()
 
             ilLargeImages.Images.Add(bmpLarge)
-            bmpLarge.Dispose()
 
             Dim bmpMed As New Bitmap(48, 48)
             g = Graphics.FromImage(bmpMed)
@@ -83,7 +82,6 @@ Public Class frmFeatures
               GraphicsUnit.Pixel)
             g.Dispose()
             ilSmallImages.Images.Add(bmpSmall)
-            bmpSmall.Dispose()
 
             g.Dispose()
             bmp.Dispose()
@@ -391,8 +389,9 @@ Public Class frmFeatures
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ' Hide keeps this instance and its collection for the next time the dialog is shown.
-        Me.Hide()
+        ' Closing a modal dialog only hides it, so this instance and its collection are kept for
+        ' the next time the dialog is shown. Hide would leave the other windows disabled under Mono.
+        Me.Close()
     End Sub
 
     Private Sub RefreshFromServer(ByVal sResetUniqueGUIDFromPendingToNotAvtivated As String)
