@@ -345,6 +345,7 @@ Partial Public Class NTFSDrive
                         For i As UInt64 = ext.FirstSector To ext.LastSector Step indxAllocSectorsPerExtent
                             Dim bytIndx() As Byte = Nothing
                             bytIndx = _ds.ReadSector(i, indxAllocSectorsPerExtent)
+                            ApplyFixups(bytIndx)
                             ' An empty read skips the block. Blocks without the "INDX" signature
                             ' are skipped by the Select below.
                             If bytIndx.Length > 0 Then
@@ -512,6 +513,8 @@ Partial Public Class NTFSDrive
                     ' Example: a record at sector 6291470 with 1024-byte records on 512-byte
                     ' sectors gives LastSector 6291471.
                     e.LastSector = Math.Round(e.FirstSector + (BPD.MFTRecordSize / BPD.BytesPerSector) - 1)
+                    e.dictPhysicalFirstSectorOffsets = _ds.LogicalSectorToPhysicalSector(e.FirstSector, BPD.BytesPerSector)
+                    e.dictPhysicalLastSectorOffsets = _ds.LogicalSectorToPhysicalSector(e.LastSector, BPD.BytesPerSector)
                     col.Add(e)
                     Return col
                 Else
@@ -554,17 +557,17 @@ Partial Public Class NTFSDrive
                 ' bytes.
                 Dim bInUse As Byte = b(ByteOffsetInByteInUse)
                 Dim boolInUseVal As Boolean = True
-                ' Bit offset 0 is tested against &H80, so bits are counted from the most
+                ' Bit offset 0 is tested against &H1, as the $Bitmap counts bits from the least
                 ' significant end of each byte.
                 Select Case BitOffsetInByteInUse
-                    Case 0 : boolInUseVal = CBool(bInUse And &H80)
-                    Case 1 : boolInUseVal = CBool(bInUse And &H40)
-                    Case 2 : boolInUseVal = CBool(bInUse And &H20)
-                    Case 3 : boolInUseVal = CBool(bInUse And &H10)
-                    Case 4 : boolInUseVal = CBool(bInUse And &H8)
-                    Case 5 : boolInUseVal = CBool(bInUse And &H4)
-                    Case 6 : boolInUseVal = CBool(bInUse And &H2)
-                    Case 7 : boolInUseVal = CBool(bInUse And &H1)
+                    Case 0 : boolInUseVal = CBool(bInUse And &H1)
+                    Case 1 : boolInUseVal = CBool(bInUse And &H2)
+                    Case 2 : boolInUseVal = CBool(bInUse And &H4)
+                    Case 3 : boolInUseVal = CBool(bInUse And &H8)
+                    Case 4 : boolInUseVal = CBool(bInUse And &H10)
+                    Case 5 : boolInUseVal = CBool(bInUse And &H20)
+                    Case 6 : boolInUseVal = CBool(bInUse And &H40)
+                    Case 7 : boolInUseVal = CBool(bInUse And &H80)
                 End Select
                 If boolInUseVal = True Then
                     retVal = 1
@@ -725,6 +728,7 @@ Partial Public Class NTFSDrive
                 ' NumberOfSectors is a Byte, so records of up to 255 sectors fit.
                 mfr.NumberOfSectors = (BPD.MFTRecordSize / BPD.BytesPerSector)
                 Dim b() As Byte = _ds.ReadSector(LogicalSector, (BPD.MFTRecordSize / BPD.BytesPerSector))
+                ApplyFixups(b)
                 ' A short read leaves the MFR unparsed.
                 If b.Length = BPD.MFTRecordSize Then
                     Dim bytfileHeader() As Byte = PtrCopy(b, ptr, 4, BPD.MFTRecordSize)
