@@ -14,20 +14,19 @@ Public Class ExplorerTests
     Public Sub ExploreVolumeShowsFoldersFilesAndTheLargeFilesRecordAndExtents()
         Dim img As String = Path.Combine(VolumeFolder(), "N.img")
         Dim listed As New List(Of String)
-        Dim picker As New Timer() With {.Interval = 50}
-        AddHandler picker.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms
-                                        Dim d = TryCast(f, PrisaBex.frmOpenNTFSVolumeDialog)
-                                        If d IsNot Nothing AndAlso d.Visible AndAlso d.Tag Is Nothing Then
-                                            d.Tag = "picked"
-                                            listed = d.lstVolumes.Items.Cast(Of String).ToList()
-                                            d.lstVolumes.SelectedItem = "N:"
-                                            d.btnOK.PerformClick()
-                                            Exit Sub
-                                        End If
-                                    Next
-                                End Sub
-        Using answerer As New MessageBoxAnswerer(), main As New PrisaBex.frmNTFSExplorerMain()
+        Using answerer As New MessageBoxAnswerer(), main As New PrisaBex.frmNTFSExplorerMain(), picker As New Timer() With {.Interval = 50}
+            AddHandler picker.Tick, Sub()
+                                        For Each f As Form In Application.OpenForms
+                                            Dim d = TryCast(f, PrisaBex.frmOpenNTFSVolumeDialog)
+                                            If d IsNot Nothing AndAlso d.Visible AndAlso d.Tag Is Nothing Then
+                                                d.Tag = "picked"
+                                                listed = d.lstVolumes.Items.Cast(Of String).ToList()
+                                                d.lstVolumes.SelectedItem = "N:"
+                                                d.btnOK.PerformClick()
+                                                Exit Sub
+                                            End If
+                                        Next
+                                    End Sub
             ' Set after the window is made: making My.Application sets the Windows user as principal.
             Threading.Thread.CurrentPrincipal = New GenericPrincipal(New GenericIdentity("tester"), New String() {"Administrators"})
             main.Show()
@@ -85,7 +84,6 @@ Public Class ExplorerTests
             Assert.Equal("Volume N", child2.Text)
             Assert.Empty(answerer.Messages)
         End Using
-        picker.Dispose()
     End Sub
 
 End Class
