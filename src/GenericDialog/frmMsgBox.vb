@@ -34,6 +34,8 @@ Public Class frmMsgBox
             TextBox1.Text = Message.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
             TextBox1.Visible = True
             Label1.Visible = False
+            ' Focus on the first button, so the text box does not start with all its text selected.
+            ActiveControl = Button1
             bottom = TextBox1.Bottom
         Else
             Label1.Text = Message
