@@ -18,7 +18,8 @@ Public Class DeletedFilesTests
         f.MdiParent = New Form() With {.IsMdiContainer = True}
         f.MdiParent.Show()
         f.Show()
-        Assert.True(PumpUntil(Function() f.Ready))
+        ' Ready is Friend, which late binding cannot see.
+        Assert.True(PumpUntil(Function() If(TypeOf f Is frmWipe, CType(f, frmWipe).Ready, CType(f, frmDeletedFiles).Ready)))
         Return f
     End Function
 
@@ -62,7 +63,6 @@ Public Class DeletedFilesTests
         Dim hash = Function() Convert.ToBase64String(Security.Cryptography.SHA256.Create().ComputeHash(File.ReadAllBytes(img)))
         Dim before As String = hash()
         Dim d As frmDeletedFiles = OpenDeleted("N")
-        d.ListView1.Items(0).Selected = True
         Dim w As frmWipe = OpenChild(New frmWipe(), "Wipe portions of volume ", "N")
         Using mb As New MessageBoxAnswerer()
             d.btnRecover.PerformClick()

@@ -14,7 +14,7 @@ Public Class WipeTests
         ' Whether every sector of the deleted file's former extents reads as zeros, read afresh.
         Dim zeros = Function()
                         Dim ds As New DiskSector.Sector("W", True, False)
-                        Dim di = New SolroLin.NTFSDrive("W").GetMFTRecord(record).colAttributes.Item("$DATA")
+                        Dim di As SolroLin.NTFSDrive.DataInformation = New SolroLin.NTFSDrive("W").GetMFTRecord(record).colAttributes.Item("$DATA")
                         Return di.AttributeHeader.colExtents.Count > 0 AndAlso di.AttributeHeader.colExtents.Cast(Of SolroLin.NTFSDrive.Extent)().All( _
                             Function(e) ds.ReadSector(e.FirstSector, e.LastSector - e.FirstSector + 1).All(Function(b) b = 0))
                     End Function

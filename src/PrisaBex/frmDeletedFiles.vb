@@ -29,7 +29,7 @@ Public Class frmDeletedFiles
     ''' <summary>
     ''' True once the search has ended, whether it listed the volume or failed to open it.
     ''' </summary>
-    Friend Searched As Boolean = False
+    Friend Ready As Boolean = False
 
     Private Sub frmDeletedFiles_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The search runs on the first Timer1 tick, so the window is drawn first, and a failure's
@@ -51,7 +51,7 @@ Public Class frmDeletedFiles
         _nd = New NTFSDrive(DriveLetter)
         Dim errs As ArrayList = _nd.Errors
         If errs.Count <> 0 Then
-            Searched = True
+            Ready = True
             PrivateMsgBox(Me, Me.Icon, AppName, "Volume " & DriveLetter & " cannot be read:" & vbNewLine & vbNewLine _
                           & Join(errs.ToArray(), vbNewLine), "OK", "", "", 2, False)
             Me.Close()
@@ -76,7 +76,7 @@ Public Class frmDeletedFiles
         ' Records that could not be read are not listed. Reading Errors drops their messages.
         _nd.Errors.Clear()
         lblStatus.Text = ListView1.Items.Count & " deleted files found in the " & records & " MFT records of volume " & DriveLetter & "."
-        Searched = True
+        Ready = True
     End Sub
 
     ''' <summary>

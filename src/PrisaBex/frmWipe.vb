@@ -29,7 +29,7 @@ Public Class frmWipe
     ''' <summary>
     ''' True once the count has ended, whether it read the volume or failed to open it.
     ''' </summary>
-    Friend Counted As Boolean = False
+    Friend Ready As Boolean = False
 
     Private Sub frmWipe_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The count runs on the first Timer1 tick, so the window is drawn first, and a failure's
@@ -42,7 +42,7 @@ Public Class frmWipe
         _nd = New NTFSDrive(DriveLetter)
         Dim errs As ArrayList = _nd.Errors
         If errs.Count <> 0 Then
-            Counted = True
+            Ready = True
             PrivateMsgBox(Me, Me.Icon, AppName, "Volume " & DriveLetter & " cannot be read:" & vbNewLine & vbNewLine _
                           & Join(errs.ToArray(), vbNewLine), "OK", "", "", 2, False)
             Me.Close()
@@ -58,7 +58,7 @@ Public Class frmWipe
                        & Utility.ConvertBytesToString(free * ClusterBytes()) & ")." & vbNewLine & vbNewLine _
                        & "Wiping overwrites every free cluster with zeros, so deleted files cannot be recovered from them. Files in use are not touched."
         btnWipe.Enabled = True
-        Counted = True
+        Ready = True
     End Sub
 
     ''' <summary>
