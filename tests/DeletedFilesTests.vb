@@ -41,7 +41,7 @@ Public Class DeletedFilesTests
         Assert.Equal("Free (resident)", Row(f, "deleted-small.txt").SubItems(3).Text)
         Assert.Equal("Free", Row(f, "deleted-big.bin").SubItems(3).Text)
         Dim listed = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
-        For Each live As String In {"readme.txt", "big.bin", "log.txt", "summary.txt", "file01.txt"}
+        For Each live As String In {"readme.txt", "big.bin", "2008.log", "summary.txt", "file01.txt"}
             Assert.DoesNotContain(live, listed)
         Next
     End Sub
