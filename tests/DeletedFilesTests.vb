@@ -40,10 +40,8 @@ Public Class DeletedFilesTests
         Next
         Assert.Equal("Free (resident)", Row(f, "deleted-small.txt").SubItems(3).Text)
         Assert.Equal("Free", Row(f, "deleted-big.bin").SubItems(3).Text)
-        Dim listed = f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
-        For Each live As String In {"readme.txt", "big.bin", "2008.log", "summary.txt", "file01.txt"}
-            Assert.DoesNotContain(live, listed)
-        Next
+        ' Only the deleted files: no live file, and no spare record that never held a file.
+        Assert.Equal({"deleted-big.bin", "deleted-small.txt"}, f.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).OrderBy(Function(t) t))
     End Sub
 
     <Theory>

@@ -80,9 +80,10 @@ Public Class frmDeletedFiles
     End Sub
 
     ''' <summary>
-    ''' One row: the long name (a DOS 8.3 name only when the record has no other), the size, the
-    ''' record number (kept in Tag for Recover) and whether the file's clusters are still free. A
-    ''' resident file lives in its MFT record, so it counts as recoverable.
+    ''' One row for a record that has a name: the long name (a DOS 8.3 name only when the record
+    ''' has no other), the size, the record number (kept in Tag for Recover) and whether the file's
+    ''' clusters are still free. A resident file lives in its MFT record, so it counts as
+    ''' recoverable.
     ''' </summary>
     Private Sub AddRow(ByVal n As Long, ByVal mfr As NTFSDrive.MFR)
         Dim name As String = ""
@@ -96,6 +97,10 @@ Public Class frmDeletedFiles
                 End If
             End If
         Next
+        ' A record that never held a file (mkntfs formats spare records ahead) has no name.
+        If name = "" Then
+            Exit Sub
+        End If
         If mfr.colAttributes.Contains("$DATA") Then
             Dim di As NTFSDrive.DataInformation = mfr.colAttributes.Item("$DATA")
             If di.AttributeHeader.NonResidentFlag = 0 Then
