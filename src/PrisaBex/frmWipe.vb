@@ -78,10 +78,6 @@ Public Class frmWipe
                           & "You can buy it under Help > Features On Demand.", "OK", "", "", 0, False)
             Exit Sub
         End If
-        If PrivateMsgBox(Me, Me.Icon, AppName, "Overwrite the free clusters of volume " & DriveLetter & " with zeros? This cannot be undone.", _
-                         "Wipe", "Cancel", "", 1, False) <> "Wipe" Then
-            Exit Sub
-        End If
         Dim wiped As Long = WipeFreeClusters()
         If wiped < 0 Then
             PrivateMsgBox(Me, Me.Icon, AppName, "Volume " & DriveLetter & " could not be written; the wipe stopped.", "OK", "", "", 2, False)
