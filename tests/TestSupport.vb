@@ -20,7 +20,7 @@ Public Module TestSupport
     ''' </summary>
     Public Function VolumeFolder() As String
         If _volumeFolder Is Nothing Then
-            Dim dir As String = Path.Combine(Path.GetTempPath(), "evlarel-tests-" & Process.GetCurrentProcess().Id)
+            Dim dir As String = Path.Combine(Path.GetTempPath(), "evlarel-tests")
             Run("bash", """" & Path.Combine(RepoRoot(), "stubs", "make-volume.sh") & """ """ & dir & """")
             _volumeFolder = dir
         End If
