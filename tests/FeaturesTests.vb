@@ -15,15 +15,11 @@ Public Class LicenceStandIn
     Private ReadOnly _process As Process
 
     Public Sub New()
-        Dim d As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        Do Until Directory.Exists(Path.Combine(d.FullName, "stubs", "LicenceServer"))
-            d = d.Parent
-        Loop
         Dim l As New TcpListener(IPAddress.Loopback, 0)
         l.Start()
         Dim port As Integer = CType(l.LocalEndpoint, IPEndPoint).Port
         l.Stop()
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(d.FullName, "stubs", "LicenceServer", "bin", "Debug", "net48", "LicenceServer.exe") & """ " & port)
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(RepoRoot(), "stubs", "LicenceServer", "bin", "Debug", "net48", "LicenceServer.exe") & """ " & port)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         _process = Process.Start(psi)
