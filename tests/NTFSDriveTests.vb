@@ -97,10 +97,20 @@ Public Class NTFSDriveTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), "evlarel-notntfs-" & Process.GetCurrentProcess().Id)
         Directory.CreateDirectory(dir)
         File.WriteAllBytes(Path.Combine(dir, "X.img"), Enumerable.Repeat(CByte(&H41), 65536).ToArray)
+        File.Copy(_img, Path.Combine(dir, "Z.img"))
         Try
             My.Settings.Item("VolumePathFormat") = Path.Combine(dir, "{0}.img")
             Assert.Equal({"Not a NTFS Drive"}, New SolroLin.NTFSDrive("X").Errors.Cast(Of String))
             Assert.Equal({"Unable to read boot sector"}, New SolroLin.NTFSDrive("Y").Errors.Cast(Of String))
+
+            ' A volume cut short after it was opened: record 0 can no longer be read.
+            Dim nd As New SolroLin.NTFSDrive("Z")
+            Assert.Empty(nd.Errors)
+            Using fs As New FileStream(Path.Combine(dir, "Z.img"), FileMode.Open, FileAccess.Write, FileShare.ReadWrite)
+                fs.SetLength(512)
+            End Using
+            Assert.Equal(0, nd.GetMFTRecord(0).colAttributes.Count)
+            Assert.Equal({"Failed to get MFT record bytes"}, nd.Errors.Cast(Of String))
         Finally
             VolumeFolder()
             Directory.Delete(dir, True)

@@ -376,7 +376,7 @@ Partial Public Class NTFSDrive
                                         indxHdr.OneIfNotLeafNode = ToByte(bytIndx, ptr)
                                         ptr += 3
                                         indxHdr.UpdateSequenceNumber = ToUInt16(bytIndx, ptr)
-                                        indxHdr.UpdateSequenceArray = PtrCopy(bytIndx, ptr, ((MFR.MFRHeader.SizeUpdateSequenceInWords - 1) * 2), BPD.MFTRecordSize)
+                                        indxHdr.UpdateSequenceArray = PtrCopy(bytIndx, ptr, ((indxHdr.SizeUpdateSequenceInWords - 1) * 2), BPD.MFTRecordSize)
 
                                         ptr = indxHdr.OffsetToTheIndexEntries
                                         Dim blnContinue As Boolean = False
@@ -675,9 +675,9 @@ Partial Public Class NTFSDrive
             Else
                 blnErr = False
             End If
-            ' If the check fails, the MFT extents are rebuilt from record 0 and the read is tried
-            ' once more. The retry checks the record number for every record.
-            If blnErr Then
+            ' If the check fails for a record other than 0, the MFT extents are rebuilt from record
+            ' 0 and the read is tried once more. The retry checks the record number for every record.
+            If blnErr And recordNumber <> 0 Then
                 GetMFTExtents()
                 mfr = GetMFTRecordInner(recordNumber, attributeMask)
                 If mfr.MFRHeader.Type <> "FILE" Then
