@@ -93,6 +93,13 @@ Public Class NTFSDriveTests
     End Sub
 
     <Fact>
+    Public Sub DriveReportPrintsAVolumeWithoutSectors()
+        Dim v As New SolroLin.DriveInformation.Volume With {.VolumeLetter = "R", .Format = "RAW"}
+        Assert.Contains("PhysicalFirstSectorOffsets {", v.ToStringVolumePerspective(0))
+        Assert.Contains("PhysicalLastSectorOffsets {", v.ToStringDiskPerspective(0))
+    End Sub
+
+    <Fact>
     Public Sub ReportsAVolumeThatIsNotNTFSOrCannotBeRead()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "evlarel-notntfs-" & Process.GetCurrentProcess().Id)
         Directory.CreateDirectory(dir)

@@ -93,8 +93,7 @@ Namespace SolroLin
                 If dik.Sectors > 0 Then
                     Try
                         ' The conversion assumes 512-byte sectors. If Sectors is 0 or the
-                        ' conversion throws, both dictionaries stay Nothing, and the ToString
-                        ' methods that walk them need them to be set.
+                        ' conversion throws, both dictionaries stay empty.
                         dik.dictPhysicalFirstSectorOffsets = s.LogicalSectorToPhysicalSector(0, 512)
                         dik.dictPhysicalLastSectorOffsets = s.LogicalSectorToPhysicalSector(dik.Sectors - 1, 512)
                     Catch ex As Exception
@@ -241,6 +240,8 @@ Private Sub WMIInfo()
                 Me.drive(MO2).Partitions.Add(part)
 
             Next
+            objCollection2.Dispose()
+            objSearch.Dispose()
 
         Next MOb
 
@@ -398,7 +399,7 @@ Private Sub WMIInfo()
             For Each DI As PhysicalDisk In Me.PhysicalDiskItems
                 ' A disk matches when its PNPID is a prefix of the upper-cased InstanceName. An
                 ' empty PNPID never matches, and only the first matching disk gets the data.
-                If DI.PNPID.Length > 0 And DI.PNPID = hardwarekey.Substring(0, DI.PNPID.Length) Then
+                If DI.PNPID.Length > 0 And hardwarekey.StartsWith(DI.PNPID, StringComparison.Ordinal) Then
                     DI.SMARTData = SMARTData
                     Exit For
                 End If
@@ -421,7 +422,7 @@ Private Sub WMIInfo()
             hardwarekey = hardwarekey.ToUpper
 
             For Each DI As PhysicalDisk In Me.PhysicalDiskItems
-                If DI.PNPID.Length > 0 And DI.PNPID = hardwarekey.Substring(0, DI.PNPID.Length) Then
+                If DI.PNPID.Length > 0 And hardwarekey.StartsWith(DI.PNPID, StringComparison.Ordinal) Then
                     DI.SMARTThreasholds = SMARTData
                     Exit For
                 End If
@@ -909,8 +910,8 @@ End Function
 
 Public Partitions As New Collection
 
-Public dictPhysicalFirstSectorOffsets As Generic.Dictionary(Of Integer, ULong)
-Public dictPhysicalLastSectorOffsets As Generic.Dictionary(Of Integer, ULong)
+Public dictPhysicalFirstSectorOffsets As New Generic.Dictionary(Of Integer, ULong)
+Public dictPhysicalLastSectorOffsets As New Generic.Dictionary(Of Integer, ULong)
 
 End Class
 
