@@ -57,7 +57,7 @@ Public Module Utility
       For i2 = 0 To value.length - 1
         str = str & String.Format("{0:X2}", value(i2))
         ii = ii + 1
-        If ii >= 450 Then
+        If ii >= 450 And i2 < value.length - 1 Then
           truncated = True
           Exit For
         End If
