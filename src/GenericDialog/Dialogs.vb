@@ -24,6 +24,7 @@ Namespace GenericDialog
             If frmMB.Cancelled Then
                 sResult = "CANCELLED"
             End If
+            frmMB.Dispose()
             frmMB = Nothing
             Return sResult
         End Function
