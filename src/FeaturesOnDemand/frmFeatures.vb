@@ -22,7 +22,7 @@ Public Class frmFeatures
 
     End Sub
 
-    Private Sub frmPurchase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmFeatures_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 
         ' Image lists are built on the first Timer1 tick rather than here, so the form can appear
