@@ -260,14 +260,10 @@ Partial Public Class NTFSDrive
     ''' </summary>
     Public Function GetDirectory(ByVal path As String, ByVal ReplaceIndexNameWithMFRNameAndDedupe As Boolean, ByVal Sort As Boolean, ByVal DirectoriesFirst As Boolean) As Collection
         Dim col As New Collection
-        Dim col2 As New Collection
         Dim MFR As UInt64 = 0
         ' Upper-casing here, together with ToUpper on each entry name, makes the match
         ' case-insensitive.
         path = path.ToUpper
-        Dim mft As UInt64 = BPD.LCN_MFT * BPD.SectorsPerCluster
-        Dim ptr As Integer = 0
-        Dim objdm As New System.Text.ASCIIEncoding
         Try
             ' An empty path throws here, and the caller gets an empty collection.
             If path.Substring(path.Length - 1, 1) = "\" Then
@@ -465,9 +461,6 @@ Partial Public Class NTFSDrive
         Dim col As New Collection
         Dim MFR As UInt64 = 0
         filespec = filespec.ToUpper
-        Dim mft As UInt64 = BPD.LCN_MFT * BPD.SectorsPerCluster
-        Dim ptr As Integer = 0
-        Dim objdm As New System.Text.ASCIIEncoding
         Try
             Dim strPath() As String = filespec.Split("\")
             ' Only the first character of the first segment is compared with the drive letter.
@@ -648,8 +641,7 @@ Partial Public Class NTFSDrive
     End Function
 
     Private Function TranslateMFTSector(ByVal sector As UInt64, ByRef TranslateError As Boolean) As UInt64
-        Dim TranslatedSector As UInt64 = TranslateExtentSector(sector, _colMFTExtents, TranslateError)
-        Return TranslatedSector
+        Return TranslateExtentSector(sector, _colMFTExtents, TranslateError)
     End Function
 
     ''' <summary>
@@ -696,7 +688,6 @@ Partial Public Class NTFSDrive
                 Return mfr
             End If
         Catch ex As Exception
-            ex = Nothing
         End Try
         Return New NTFSDrive.MFR
     End Function
@@ -806,7 +797,6 @@ Partial Public Class NTFSDrive
                 strTmp &= ToChar(bytes, ptr)
             Next
         Catch ex As Exception
-            ex = Nothing
         End Try
         Return strTmp
     End Function
@@ -828,7 +818,6 @@ Partial Public Class NTFSDrive
                 LoopCount += 1
             Loop Until c = Chr(0) Or LoopCount = MaxCharacters
         Catch ex As Exception
-            ex = Nothing
         End Try
         Return strTmp
     End Function
@@ -924,8 +913,8 @@ Partial Public Class NTFSDrive
             Dim tmpstr As String = ""
             tmpstr &= Utility.AddToStringLine(tabLevel, "Master File Record Flags {")
             tabLevel += 1
-            tmpstr &= Utility.AddToStringKVLine(tabLevel, "InUse", CBool(InUse))
-            tmpstr &= Utility.AddToStringKVLine(tabLevel, "Directory", CBool(Directory))
+            tmpstr &= Utility.AddToStringKVLine(tabLevel, "InUse", InUse)
+            tmpstr &= Utility.AddToStringKVLine(tabLevel, "Directory", Directory)
             tabLevel -= 1
             tmpstr &= Utility.AddToStringLine(tabLevel, "}") & vbCrLf
 
@@ -1610,7 +1599,6 @@ Partial Public Class NTFSDrive
 
         Function ToString(ByRef tabLevel As Long) As String
             Dim tmpstr As String = ""
-            Dim br As Long = 5
             tmpstr &= Utility.AddToStringLine(tabLevel, "Volume Information {")
             tabLevel += 1
             tmpstr &= AttributeHeader.ToString(tabLevel)
