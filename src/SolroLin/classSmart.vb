@@ -175,7 +175,7 @@ Private Sub WMIInfo()
 
         Dim objCollection As ManagementObjectCollection
         Dim objSearch As ManagementObjectSearcher
-        Dim MOb As ManagementObject
+        Dim objPartition As ManagementObject
 
         objSearch = New ManagementObjectSearcher("\root\cimv2", "select * from Win32_DiskPartition")
         If UseWMITimeout Then
@@ -188,14 +188,14 @@ Private Sub WMIInfo()
 
         Dim hardwarekey As String = ""
 
-        Dim MO As String
+        Dim PartitionDeviceID As String
 
-        For Each MOb In objCollection
+        For Each objPartition In objCollection
 
 
-            MO = CStr(MOb("deviceid"))
+            PartitionDeviceID = CStr(objPartition("deviceid"))
 
-            objSearch = New ManagementObjectSearcher("\root\cimv2", "ASSOCIATORS OF {Win32_DiskPartition.DeviceID='" & MO & "'} where assocclass=Win32_LogicalDiskToPartition")
+            objSearch = New ManagementObjectSearcher("\root\cimv2", "ASSOCIATORS OF {Win32_DiskPartition.DeviceID='" & PartitionDeviceID & "'} where assocclass=Win32_LogicalDiskToPartition")
             If UseWMITimeout Then
                 objSearch.Options.Timeout = New TimeSpan(0, 0, 15)
                 objSearch.Options.ReturnImmediately = True
@@ -203,28 +203,28 @@ Private Sub WMIInfo()
 
             Dim objCollection2 As ManagementObjectCollection = objSearch.Get
 
-            For Each MO2B As ManagementObject In objCollection2
-                Dim MO2 As String = CStr(MO2B("deviceid"))
+            For Each objLogicalDisk As ManagementObject In objCollection2
+                Dim VolumeLetter As String = CStr(objLogicalDisk("deviceid"))
 
 
 
                 'we have the Volume letter and link it to the Partition for that Volume!
-                MO2 = MO2.Trim.Substring(0, 1).ToUpper
+                VolumeLetter = VolumeLetter.Trim.Substring(0, 1).ToUpper
 
                 Dim part As Partition
                 ' Partitions are keyed by their WMI DeviceID. A partition associated with more
                 ' than one logical disk is reused, but it keeps the letter and volume it was first
                 ' created with.
-                If PartitionItems.Contains(MO) Then
-                    part = PartitionItems.Item(MO)
+                If PartitionItems.Contains(PartitionDeviceID) Then
+                    part = PartitionItems.Item(PartitionDeviceID)
                 Else
                     part = New Partition
-                    part.Name = MO
-                    part.VolumeLetter = MO2
-                    part.Volume = Me.drive(MO2)
+                    part.Name = PartitionDeviceID
+                    part.VolumeLetter = VolumeLetter
+                    part.Volume = Me.drive(VolumeLetter)
                     ' A DeviceID such as "Disk #0, Partition #1" gives disk 0 and partition 1. If
                     ' parsing fails, both numbers stay 0.
-                    Dim tempword As String() = MO.Split(",")
+                    Dim tempword As String() = PartitionDeviceID.Split(",")
                     Try
                         Dim tempword2 As String() = tempword(0).Trim.Split("#")
                         part.PhysicalDiskNumber = Integer.Parse(tempword2(1).Trim)
@@ -234,16 +234,16 @@ Private Sub WMIInfo()
 
                     End Try
 
-                    Me.PartitionItems.Add(part, MO)
+                    Me.PartitionItems.Add(part, PartitionDeviceID)
                 End If
 
-                Me.drive(MO2).Partitions.Add(part)
+                Me.drive(VolumeLetter).Partitions.Add(part)
 
             Next
             objCollection2.Dispose()
             objSearch.Dispose()
 
-        Next MOb
+        Next objPartition
 
         ' GET WMI INFORMATION ABOUT HARDWARE
 
@@ -254,22 +254,22 @@ Private Sub WMIInfo()
             objSearch.Options.ReturnImmediately = True
         End If
 
-        For Each objLogicalDisk As ManagementObject In objSearch.Get
+        For Each objDiskDrive As ManagementObject In objSearch.Get
 
-            Dim PhysicalDiskNumber = CStr(objLogicalDisk.Item("DeviceID"))
+            Dim PhysicalDiskNumber = CStr(objDiskDrive.Item("DeviceID"))
             ' A DeviceID such as \\.\PHYSICALDRIVE2 is reduced to "2".
             PhysicalDiskNumber = PhysicalDiskNumber.ToUpper.Replace("\\.\PHYSICALDRIVE", "")
 
             Dim hardwarename As String = ""
             Try
-                hardwarename = "" & objLogicalDisk("Model")
+                hardwarename = "" & objDiskDrive("Model")
             Catch ex As Exception
 
             End Try
 
             Dim hardwareserialnumber As String = ""
             Try
-                Dim sn = "" & objLogicalDisk("SerialNumber")
+                Dim sn = "" & objDiskDrive("SerialNumber")
 
                 If sn.length > 3 Then
                     Try
@@ -297,7 +297,7 @@ Private Sub WMIInfo()
 
             hardwarekey = ""
             Try
-                hardwarekey = CStr(objLogicalDisk.Item("PNPDeviceID"))
+                hardwarekey = CStr(objDiskDrive.Item("PNPDeviceID"))
             Catch ex As Exception
 
             End Try
@@ -334,7 +334,7 @@ Private Sub WMIInfo()
 
             Next
 
-        Next objLogicalDisk
+        Next objDiskDrive
 
         Try
             objSearch = New ManagementObjectSearcher("root\cimv2", "SELECT * FROM Win32_Volume")
@@ -342,8 +342,8 @@ Private Sub WMIInfo()
                 objSearch.Options.Timeout = New TimeSpan(0, 0, 15)
                 objSearch.Options.ReturnImmediately = True
             End If
-            For Each objLogicalDisk As ManagementObject In objSearch.Get
-                Dim VolumeLetter As String = CStr(objLogicalDisk.Item("Caption"))
+            For Each objVolume As ManagementObject In objSearch.Get
+                Dim VolumeLetter As String = CStr(objVolume.Item("Caption"))
                 ' A volume with no letter has a Caption that starts with a path character. The
                 ' indexer then returns a detached Volume, so the boot and page-file flags for that
                 ' volume are discarded.
@@ -355,7 +355,7 @@ Private Sub WMIInfo()
                 Try
                     ' A boolean converted with CStr gives "True", which is why the comparison is
                     ' case-insensitive.
-                    tempstring = CStr(objLogicalDisk.Item("BootVolume"))
+                    tempstring = CStr(objVolume.Item("BootVolume"))
                     If tempstring.ToUpper = "TRUE" Then
                         thisItem.SystemDrive = True
                     End If
@@ -363,7 +363,7 @@ Private Sub WMIInfo()
 
                 End Try
                 Try
-                    tempstring = CStr(objLogicalDisk.Item("PageFilePresent"))
+                    tempstring = CStr(objVolume.Item("PageFilePresent"))
                     If tempstring.ToUpper = "TRUE" Then
                         thisItem.PageFileDrive = True
                     End If
@@ -388,12 +388,12 @@ Private Sub WMIInfo()
 
         Dim SMARTData As Byte()
 
-        For Each objLogicalDisk As ManagementObject In objSearch.Get
+        For Each objSMARTData As ManagementObject In objSearch.Get
 
             hardwarekey = ""
             SMARTData = Nothing
-            SMARTData = objLogicalDisk.Item("VendorSpecific")
-            hardwarekey = CStr(objLogicalDisk("InstanceName"))
+            SMARTData = objSMARTData.Item("VendorSpecific")
+            hardwarekey = CStr(objSMARTData("InstanceName"))
             hardwarekey = hardwarekey.ToUpper
 
             For Each DI As PhysicalDisk In Me.PhysicalDiskItems
@@ -413,12 +413,12 @@ Private Sub WMIInfo()
             objSearch.Options.ReturnImmediately = True
         End If
 
-        For Each objLogicalDisk As ManagementObject In objSearch.Get
+        For Each objThresholds As ManagementObject In objSearch.Get
 
             hardwarekey = ""
             SMARTData = Nothing
-            SMARTData = objLogicalDisk.Item("VendorSpecific")
-            hardwarekey = CStr(objLogicalDisk("InstanceName"))
+            SMARTData = objThresholds.Item("VendorSpecific")
+            hardwarekey = CStr(objThresholds("InstanceName"))
             hardwarekey = hardwarekey.ToUpper
 
             For Each DI As PhysicalDisk In Me.PhysicalDiskItems
@@ -522,7 +522,7 @@ Private Sub WMIInfo()
                         ' Every label must have exactly four '|'-separated fields, in the order
                         ' critical flag, Better, short name and long description. Text inside a
                         ' label must not contain '|'.
-                        Dim strings() As String = CStr(dictSMARTAttributeLabel.Item(tempKey)).Split("|")
+                        Dim strings() As String = dictSMARTAttributeLabel.Item(tempKey).Split("|")
                         smart.CriticalAttribute = (strings(0) = "1")
                         smart.Better = strings(1)
                         smart.Description = strings(2)
