@@ -23,7 +23,7 @@ Public Class Features
     ''' </summary>
     Public _LastRegistrationRefresh As Date = Date.MinValue
 
-    Private Const WebTimeoutMilliseconds As Integer = 5000
+    Friend Const WebTimeoutMilliseconds As Integer = 5000
 
     Private _Settings As ApplicationSettingsBase
     Private _AppName As String

@@ -19,8 +19,8 @@ Public Class frmPurchase
     Private Sub frmPurchase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Dim req As HttpWebRequest = CType(WebRequest.Create(URL), HttpWebRequest)
-            req.Timeout = 5000
-            req.ReadWriteTimeout = 5000
+            req.Timeout = Features.WebTimeoutMilliseconds
+            req.ReadWriteTimeout = Features.WebTimeoutMilliseconds
             Using resp = req.GetResponse(), sr As New StreamReader(resp.GetResponseStream(), Encoding.UTF8)
                 ' Line ends are made vbCrLf so the multi-line TextBox breaks lines everywhere.
                 txtPage.Text = sr.ReadToEnd().Replace(vbCr, "").Replace(vbLf, vbCrLf)
